@@ -6,7 +6,7 @@ Public Class PrintReceiptTest
             {"rcn_cash", 1000D}, {"rcn_chk", 500D}, {"rcn_amount", 1500D},
             {"rcc_chqddno", "CHQ77"}, {"rcd_chqdddate", New Date(2026, 12, 1)}}, "1 Lake St", "Adyar")
 
-        Dim area As String = PrintArea(SignInAndOpen(NewClient(), url))
+        Dim area As String = PrintArea(SignIn(NewClient(), url))
 
         Assert.Contains("City General Hospital", area)
         Assert.Contains("Patient Name: Ravi Kumar", area)

@@ -36,10 +36,10 @@ Friend Module Site
         Return New HttpClient(New HttpClientHandler With {.CookieContainer = New Net.CookieContainer()}) With {.BaseAddress = SiteUrl}
     End Function
 
-    ''' <summary>Signs in through the sign-in stand-in, which goes back to the page; returns that page.</summary>
-    Friend Function SignInAndOpen(ByVal client As HttpClient, ByVal url As String) As String
-        Dim signIn As String = "SignIn.aspx?ReturnUrl=" & Uri.EscapeDataString("/" & url)
-        Return PostBack(client, signIn, client.GetStringAsync(signIn).Result,
+    ''' <summary>Signs in through the sign-in stand-in, which goes back to returnUrl where one is given; returns the page it answers with.</summary>
+    Friend Function SignIn(ByVal client As HttpClient, Optional ByVal returnUrl As String = "") As String
+        Dim page As String = "SignIn.aspx" & If(returnUrl = "", "", "?ReturnUrl=" & Uri.EscapeDataString("/" & returnUrl))
+        Return PostBack(client, page, client.GetStringAsync(page).Result,
                         New Dictionary(Of String, String) From {{"txtUserName", "asha"}, {"txtCounter", "C7"}, {"btSignIn", "Sign in"}})
     End Function
 
