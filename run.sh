@@ -62,6 +62,7 @@ http {
     server {
         listen 127.0.0.1:$PORT;
         root $ROOT/src;
+        location = / { return 302 /SignIn.aspx; }
         location / {
             include /etc/nginx/fastcgi_params;
             fastcgi_param PATH_INFO "";
@@ -89,7 +90,7 @@ EOF
 case "${1:-}" in
     start)
         install; database; site
-        echo "Serving http://127.0.0.1:$PORT/SignIn.aspx; Ctrl+C stops it."
+        echo "Serving http://127.0.0.1:$PORT/; Ctrl+C stops it."
         wait ;;
     test)
         install; database; site
