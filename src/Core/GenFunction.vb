@@ -14,7 +14,7 @@ Namespace Cylaza.Mediware.CAS.Core
         ''' <summary>Appends an entry to the site's log file, App_Data/ErrorLog.txt.</summary>
         Public Sub AddToLogFile(ByVal message As String, ByVal ex As Exception, ByVal moduleName As String, ByVal userName As String)
             Dim entry As String = String.Join(" | ", Now.ToString("yyyy-MM-dd HH:mm:ss"), message, moduleName, userName) &
-                Environment.NewLine & If(ex Is Nothing, "", ex.ToString() & Environment.NewLine)
+                Environment.NewLine & ex.ToString() & Environment.NewLine
             IO.File.AppendAllText(HttpContext.Current.Server.MapPath("~/App_Data/ErrorLog.txt"), entry)
         End Sub
 
