@@ -165,7 +165,7 @@ Partial Class Insurance_CashCollectionPrint
                 strBillHTML = strBillHTML.Replace("[Total]", FormatNumber(totalAmount, Convert.ToInt32(decimalCount)))
 
                 If dtBill.Rows(0).Item("Remarks").ToString() <> "" Then
-                    strBillHTML = strBillHTML.Replace("[Remarks]", dtBill.Rows(0).Item("Remarks"))
+                    strBillHTML = strBillHTML.Replace("[Remarks]", Server.HtmlEncode(dtBill.Rows(0).Item("Remarks").ToString()))
                 Else
                     strBillHTML = strBillHTML.Replace("[Remarks]", " ")
                 End If

@@ -80,6 +80,8 @@ Public Class ReceiptRulesTests
         Dim remarks As Dictionary(Of String, Object) = Cash(50D)
         remarks("rcc_remarks") = "Paid at desk"
         Assert.Contains("Remarks: Paid at desk</div>", Print(remarks))
+        remarks("rcc_remarks") = "Cheque for <Ravi> & Co"
+        Assert.Contains("Remarks: Cheque for &lt;Ravi&gt; &amp; Co</div>", Print(remarks))
         Assert.Contains("Remarks:  </div>", Print(Cash(50D)))
     End Sub
 
