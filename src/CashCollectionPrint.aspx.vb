@@ -91,6 +91,8 @@ Partial Class Insurance_CashCollectionPrint
                 printItemHTML.AppendLine("     <tbody >")
                 For Each item As DataRow In dtBill.Select()
                     serialCount = serialCount + 1
+                    cashflg = False
+                    chqflag = False
 
                     printItemHTML.AppendLine("<tr>")
                     printItemHTML.AppendLine("<td style='width:2px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & serialCount & "</td>")
@@ -103,7 +105,6 @@ Partial Class Insurance_CashCollectionPrint
                         printItemHTML.AppendLine("<td style='width:3px;text-align:left;padding-top: .5em; padding-bottom: .5em;'></td>")
                         printItemHTML.AppendLine("<td style='width:3px;text-align:right;padding-top: .5em; padding-bottom: .5em;'>" & FormatNumber(IIf(Convert.ToDouble(item("RCN_CASH")) <> 0, Convert.ToDouble(item("RCN_CASH").ToString()), 0), Convert.ToInt32(decimalCount)) & "</td>")
                         printItemHTML.AppendLine("</tr>")
-                        printItemHTML.AppendLine("<tr>")
                         cashflg = True
                     End If
                     If item("RCN_CHK") <> 0 Then
@@ -125,6 +126,7 @@ Partial Class Insurance_CashCollectionPrint
                     End If
                     If cashflg And chqflag Then
                         serialCount = serialCount + 1
+                        printItemHTML.AppendLine("<tr>")
                         printItemHTML.AppendLine("<td style='width:2px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & serialCount & "</td>")
 
                         printItemHTML.AppendLine("<td style='width:5px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & serialword & "</td>")
@@ -157,7 +159,7 @@ Partial Class Insurance_CashCollectionPrint
                         printItemHTML.AppendLine("</tr>")
                     End If
 
-                    totalAmount += FormatNumber(IIf(Convert.ToDouble(dtBill.Rows(0).Item("RCN_AMOUNT").ToString()) <> 0, dtBill.Rows(0).Item("RCN_AMOUNT").ToString(), 0), Convert.ToInt32(decimalCount))
+                    totalAmount += FormatNumber(IIf(Convert.ToDouble(item("RCN_AMOUNT").ToString()) <> 0, item("RCN_AMOUNT").ToString(), 0), Convert.ToInt32(decimalCount))
 
                 Next
                 printItemHTML.AppendLine("        </tbody></table>")
