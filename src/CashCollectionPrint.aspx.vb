@@ -1282,11 +1282,9 @@ Partial Class Insurance_CashCollectionPrint
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim objCriteria As Criteria
-        Dim dto As New HospitalDto
-        Dim gen As New GenFunction
+        Dim dto As HospitalDto
         Dim objHospital As New HospitalBLL
 
-        Dim objBLL As New OPBillBLL
         ' For getting the Sysparamerter from Console
 
         objCriteria = New Criteria()
