@@ -24,7 +24,7 @@ Partial Class Insurance_CashCollectionPrint
 
     Private Sub PrintBill(ByVal rpcslno As String, custname As String, billno As String, counter As String)
         Dim obj As New InsuranceBLL
-        Dim dtBill As New DataTable
+        Dim dtBill As DataTable
         Dim strBillHTML As String = ""
         Dim objgenfun As New GenFunction
         Dim serialCount As Integer = 0
@@ -32,9 +32,7 @@ Partial Class Insurance_CashCollectionPrint
         Dim totalAmount As Double = 0
         Dim cashflg As Boolean = False
         Dim chqflag As Boolean = False
-        Dim serialword As String = ""
-
-        printItemHTML.Append("")
+        Dim paymentType As String = ""
 
         Try
             Me.spTitle.InnerText = ""
@@ -99,8 +97,8 @@ Partial Class Insurance_CashCollectionPrint
 
                     If item("RCN_CASH") <> 0 Then
 
-                        serialword = "Cash"
-                        printItemHTML.AppendLine("<td style='width:5px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & serialword & "</td>")
+                        paymentType = "Cash"
+                        printItemHTML.AppendLine("<td style='width:5px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & paymentType & "</td>")
                         printItemHTML.AppendLine("<td style='width:2px;text-align:left;padding-top: .5em; padding-bottom: .5em;'></td>")
                         printItemHTML.AppendLine("<td style='width:3px;text-align:left;padding-top: .5em; padding-bottom: .5em;'></td>")
                         printItemHTML.AppendLine("<td style='width:3px;text-align:right;padding-top: .5em; padding-bottom: .5em;'>" & FormatNumber(IIf(Convert.ToDouble(item("RCN_CASH")) <> 0, Convert.ToDouble(item("RCN_CASH").ToString()), 0), Convert.ToInt32(decimalCount)) & "</td>")
@@ -108,20 +106,20 @@ Partial Class Insurance_CashCollectionPrint
                         cashflg = True
                     End If
                     If item("RCN_CHK") <> 0 Then
-                        serialword = "Cheque"
+                        paymentType = "Cheque"
                         chqflag = True
                     End If
                     If item("RCN_DD") <> 0 Then
-                        serialword = "DD"
+                        paymentType = "DD"
                         chqflag = True
                     End If
 
                     If item("RCN_CARD") <> 0 Then
-                        serialword = "Card"
+                        paymentType = "Card"
                         chqflag = True
                     End If
                     If (item("RCN_NEFT") <> 0) Then
-                        serialword = "Transfer"
+                        paymentType = "Transfer"
                         chqflag = True
                     End If
                     If cashflg And chqflag Then
@@ -129,10 +127,10 @@ Partial Class Insurance_CashCollectionPrint
                         printItemHTML.AppendLine("<tr>")
                         printItemHTML.AppendLine("<td style='width:2px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & serialCount & "</td>")
 
-                        printItemHTML.AppendLine("<td style='width:5px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & serialword & "</td>")
+                        printItemHTML.AppendLine("<td style='width:5px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & paymentType & "</td>")
 
 
-                        If (serialword = "Transfer") Then
+                        If (paymentType = "Transfer") Then
                             printItemHTML.AppendLine("<td style='width:2px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & item("RCC_NEFTREFNO") & "</td>")
                             printItemHTML.AppendLine("<td style='width:3px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & item("RCD_NEFTDATE") & "</td>")
                         Else
@@ -146,8 +144,8 @@ Partial Class Insurance_CashCollectionPrint
 
                     ElseIf (Not cashflg And chqflag) Then
 
-                        printItemHTML.AppendLine("<td style='width:5px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & serialword & "</td>")
-                        If (serialword = "Transfer") Then
+                        printItemHTML.AppendLine("<td style='width:5px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & paymentType & "</td>")
+                        If (paymentType = "Transfer") Then
                             printItemHTML.AppendLine("<td style='width:2px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & item("RCC_NEFTREFNO") & "</td>")
                             printItemHTML.AppendLine("<td style='width:3px;text-align:left;padding-top: .5em; padding-bottom: .5em;'>" & item("RCD_NEFTDATE") & "</td>")
                         Else
@@ -176,9 +174,7 @@ Partial Class Insurance_CashCollectionPrint
                 strBillHTML = strBillHTML.Replace("[counter]", Session("InsCounter").ToString())
 
                 strBillHTML = strBillHTML.Replace("[user]", Session("UserName").ToString())
-                Dim rupess As String = GetInWords(IIf(Convert.ToDouble(dtBill.Rows(0).Item("RCN_AMOUNT").ToString()) <> 0, dtBill.Rows(0).Item("RCN_AMOUNT").ToString(), 0))
-
-                strBillHTML = strBillHTML.Replace("[rupees]", rupess.ToString())
+                strBillHTML = strBillHTML.Replace("[rupees]", GetInWords(IIf(Convert.ToDouble(dtBill.Rows(0).Item("RCN_AMOUNT").ToString()) <> 0, dtBill.Rows(0).Item("RCN_AMOUNT").ToString(), 0)))
 
                 Me.PrintAreaDiv.InnerHtml = strBillHTML
 
